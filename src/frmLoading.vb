@@ -1,0 +1,2 @@
+Public Class frmLoading
+End Class
