@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Reflection
-Imports System.Windows.Forms
 
 ''' <summary>
 ''' Runs QuicReports' own Main with this process's command line; each timer tick writes every

@@ -2,8 +2,6 @@
 ' from the stand-in's own plain XML .repx layout; its SqlDataSource fills from PostgreSQL through
 ' Npgsql, standing in for Microsoft SQL Server; the preview window and the designer control show
 ' the report's name, its data source's name and each query's rows.
-Imports System.Data
-Imports System.Windows.Forms
 Imports Npgsql
 Imports DevExpress.DataAccess.ConnectionParameters
 Imports DevExpress.DataAccess.Sql
