@@ -163,6 +163,7 @@ Module MainModule
                     If Not isWindowsAuthentication Then
                         sqlParams.UserName = Common.SqlServerLogin
                         sqlParams.Password = Common.SqlServerPassword
+                        sqlParams.AuthorizationType = MsSqlAuthorizationType.SqlServer
                     Else
                         sqlParams.AuthorizationType = MsSqlAuthorizationType.Windows
                     End If
@@ -174,6 +175,7 @@ Module MainModule
                     If Not isWindowsAuthentication Then
                         sqlParams.UserName = Common.SqlServerLogin
                         sqlParams.Password = Common.SqlServerPassword
+                        sqlParams.AuthorizationType = MsSqlAuthorizationType.SqlServer
                     Else
                         sqlParams.AuthorizationType = MsSqlAuthorizationType.Windows
                     End If

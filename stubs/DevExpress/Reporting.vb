@@ -109,9 +109,10 @@ Namespace DataAccess.Sql
 End Namespace
 
 Namespace DataAccess.ConnectionParameters
+    ''' <summary>New connection parameters, and those of a loaded report, start at Windows.</summary>
     Public Enum MsSqlAuthorizationType
-        SqlServer
         Windows
+        SqlServer
     End Enum
 
     Public Class MsSqlConnectionParameters
