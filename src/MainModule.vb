@@ -70,10 +70,10 @@ Module MainModule
                             cCount += 1
                             Common.SqlServerPassword = cla(cCount)
                         ElseIf cmd = "-otu" Or cmd = "/otu" Then
-                            ' The argument after -otum is consumed but not used.
                             cCount += 1
                             Common.UserName = cla(cCount)
                         ElseIf cmd = "-otum" Or cmd = "/otum" Then
+                            ' The argument after -otum is consumed but not used.
                             cCount += 1
                             ' This replaces any login and password given earlier with the pair
                             ' from PIS.
