@@ -204,7 +204,7 @@ Module MainModule
                     frmLoading.Visible = False
                     frmQR.ShowDialog()
                 Else
-                    Using rpfTool As New ReportPrintTool(CType(xtraReport, DevExpress.XtraReports.IReport))
+                    Using rpfTool As New ReportPrintTool(xtraReport)
 
                         frmLoading.Visible = False
                         rpfTool.ShowRibbonPreviewDialog()

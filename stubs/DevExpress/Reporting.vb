@@ -6,15 +6,8 @@ Imports Npgsql
 Imports DevExpress.DataAccess.ConnectionParameters
 Imports DevExpress.DataAccess.Sql
 
-Namespace XtraReports
-    Public Interface IReport
-    End Interface
-End Namespace
-
 Namespace XtraReports.UI
     Public Class XtraReport
-        Implements IReport
-
         Public Property Name As String
         Public Property DisplayName As String
         Public Property DataSource As Object
@@ -47,7 +40,7 @@ Namespace XtraReports.UI
 
         Private ReadOnly report As XtraReport
 
-        Public Sub New(report As IReport)
+        Public Sub New(report As XtraReport)
             Me.report = report
         End Sub
 
