@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' One test a job of shared/JOBS.md: each starts the host with the job's options against the
+''' One test a job of the program: each starts the host with the job's options against the
 ''' sample database (tests/sample.sql) and reads what the windows showed.
 ''' </summary>
 Public Class JobTests
